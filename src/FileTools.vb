@@ -23,6 +23,22 @@ Friend Module FileTools
 
     End Function
 
+    Public Function mmCopyZipCompressedFileFromFromZipToDirectory(ByVal zipFile As String, ByVal destinationPath As String) As Boolean
+
+        Try
+            ' The file that the zip holds (its first entry) is written to exactly the destination
+            ' path, replacing a file there.
+            Using archive As IO.Compression.ZipArchive = IO.Compression.ZipFile.OpenRead(zipFile)
+                IO.Compression.ZipFileExtensions.ExtractToFile(archive.Entries(0), destinationPath, True)
+            End Using
+            Return True
+        Catch ex As Exception
+            MsgBox(ex.Message.ToString, MsgBoxStyle.Critical, "velmemexTool.vb")
+            Return False
+        End Try
+
+    End Function
+
     Public Function BrowseForFolder(ByVal startDirectory As String) As String
 
         Dim folderDialog As New OpenFileDialog()
