@@ -31,9 +31,9 @@ Public NotInheritable Class UpdateForm
                 Exit Sub
             End If
             LogBox.Items.Add("File: " & lsExeFile)
-            Call ProcessKiller(lsExeFile)
+            Call ProcessKiller(Path.GetFileNameWithoutExtension(lsExeFile))
             LogBox.Items.Add("LoadExeVersion: " & lsExeFile)
-            Dim lsMsg As String = FileTools.GetFileVersion(lsExeFile)
+            Dim lsMsg As String = FileVersionInfo.GetVersionInfo(lsExeFile).ProductName & " " & FileTools.GetFileVersion(lsExeFile)
             If lsMsg.StartsWith("MyAppUpdate") = False Then
                 MsgBox("MyAppUpdate Executable: " & lsExeFile & vbCrLf & "MyAppUpdateFile.exe is: " & lsMsg, 16, cGlobals.MyTitle)
                 Me.Close()
@@ -93,7 +93,7 @@ Public NotInheritable Class UpdateForm
             Catch
             End Try
             lsZipFile = FileTools.CombinePaths(lsDownloadFolder, "" & cGlobals.MyAppUpdateFile & ".zip")
-            If (FileTools.DownloadFile("Getting File", lsZipFile, ProgressBar, StatusLabel, HintLabel, False, False) = True) Then
+            If (FileTools.DownloadFile(My.Settings.UrlApp & "/" & Path.GetFileName(lsZipFile), lsZipFile, ProgressBar, StatusLabel, HintLabel, False, False) = True) Then
                 LogBox.Items.Add("mmDownload: " & lsZipFile)
                 ZipFile.ExtractToDirectory(lsZipFile, lsCurrentFolder)
                 LogBox.Items.Add("ZipFile.ExtractDirectory: " & lsZipFile)
@@ -104,7 +104,7 @@ Public NotInheritable Class UpdateForm
             System.Windows.Forms.Application.DoEvents()
 
             lsZipFile = FileTools.CombinePaths(lsDownloadFolder, cGlobals.ProgramName & ".zip")
-            If (FileTools.DownloadFile("Getting File", lsZipFile, ProgressBar, StatusLabel, HintLabel, False, False) = True) Then
+            If (FileTools.DownloadFile(My.Settings.UrlApp & "/" & Path.GetFileName(lsZipFile), lsZipFile, ProgressBar, StatusLabel, HintLabel, False, False) = True) Then
                 LogBox.Items.Add("mmDownload: " & lsZipFile)
                 ZipFile.ExtractToDirectory(lsZipFile, lsString)
             Else
@@ -115,7 +115,7 @@ Public NotInheritable Class UpdateForm
             Me.Refresh()
             lsZipFile = FileTools.CombinePaths(lsDownloadFolder, cGlobals.AppRunFile & ".zip")
             lsCopyZipToDir = "AppRun.exe"
-            If (FileTools.DownloadFile("Getting File", lsZipFile, ProgressBar, StatusLabel, HintLabel, False, False) = True) Then
+            If (FileTools.DownloadFile(My.Settings.UrlApp & "/" & Path.GetFileName(lsZipFile), lsZipFile, ProgressBar, StatusLabel, HintLabel, False, False) = True) Then
 
                 LogBox.Items.Add("mmDownload: " & lsZipFile)
                 If (FileTools.mmCopyZipCompressedFileFromFromZipToDirectory(lsZipFile, lsCopyZipToDir)) = True Then
@@ -140,7 +140,7 @@ Public NotInheritable Class UpdateForm
             lsZipFile = FileTools.CombinePaths(lsDownloadFolder, cGlobals.AppRunFile & ".zip")
             lsCopyZipToDir = FileTools.CombinePaths(lsAppFolder, "AppRun.exe")
 
-            If (FileTools.DownloadFile("Getting File", lsZipFile, ProgressBar, StatusLabel, HintLabel, False, False) = True) Then
+            If (FileTools.DownloadFile(My.Settings.UrlApp & "/" & Path.GetFileName(lsZipFile), lsZipFile, ProgressBar, StatusLabel, HintLabel, False, False) = True) Then
 
                 LogBox.Items.Add("mmDownload: " & lsZipFile)
                 If (FileTools.mmCopyZipCompressedFileFromFromZipToDirectory(lsZipFile, lsCopyZipToDir)) = True Then
@@ -158,7 +158,7 @@ Public NotInheritable Class UpdateForm
             lsZipFile = FileTools.CombinePaths(lsDownloadFolder, cGlobals.mmAppUpdateAppSettingsXMLFile & ".zip")
             lsCopyZipToDir = lsExeFile
 
-            If (FileTools.DownloadFile("Getting", lsZipFile, ProgressBar, StatusLabel, HintLabel, False, False) = True) Then
+            If (FileTools.DownloadFile(My.Settings.UrlApp & "/" & Path.GetFileName(lsZipFile), lsZipFile, ProgressBar, StatusLabel, HintLabel, False, False) = True) Then
                 LogBox.Items.Add("mmDownload: " & lsZipFile)
                 If (FileTools.mmCopyZipCompressedFileFromFromZipToDirectory(lsZipFile, lsCopyZipToDir)) = True Then
                     LogBox.Items.Add("ZipFile.ExtractDirectory: " & lsCopyZipToDir)

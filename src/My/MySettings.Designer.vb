@@ -25,6 +25,14 @@ Namespace My
         End Sub
 #End Region
 
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://www.app-site.example")> _
+        Public ReadOnly Property UrlApp() As String
+            Get
+                Return CType(Me("UrlApp"), String)
+            End Get
+        End Property
+
         Public Shared Function GetInstance() As MySettings
             If Not addedHandler Then
                 SyncLock addedHandlerLockObject
