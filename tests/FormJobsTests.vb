@@ -1,5 +1,3 @@
-Imports System.IO.Compression
-
 Public Class FormJobsTests
     Implements IDisposable
 

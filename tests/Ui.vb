@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ' Plays the user for the form's handlers: presses a button, hidden or not, answers the folder

@@ -1,9 +1,3 @@
-Imports System.IO.Compression
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Reflection
-Imports System.Reflection.Emit
-
 ' The Update button reads and writes beside the program (the test host's folder here) and in the
 ' working folder; each test takes away all that it or the update leaves there.
 Public Class UpdateTests
