@@ -121,78 +121,81 @@ Friend Module FileTools
                 Return False
             End Try
 
-            'Delete the file
-            If IO.File.Exists(destinationPath) Then
-                Try
-                    ' An existing destination is removed first; if that fails the download stops
-                    ' and returns False.
-                    My.Computer.FileSystem.DeleteFile(destinationPath)
-                Catch download_Error As System.Exception
-                    MsgBox(download_Error.Message.ToString, MsgBoxStyle.Critical, "velmemexTool.vb")
-                    Return False
+            Using response
+                'Delete the file
+                If IO.File.Exists(destinationPath) Then
+                    Try
+                        ' An existing destination is removed first; if that fails the download stops
+                        ' and returns False.
+                        My.Computer.FileSystem.DeleteFile(destinationPath)
+                    Catch download_Error As System.Exception
+                        MsgBox(download_Error.Message.ToString, MsgBoxStyle.Critical, "velmemexTool.vb")
+                        Return False
 
-                End Try
-            End If
+                    End Try
+                End If
 
-            ' Size in bytes from the response header; it is also the progress bar maximum, because
-            ' ReportProgress sets Value in bytes.
-            Dim iSize As Long = response.ContentLength
+                ' Size in bytes from the response header, -1 when it gives none; it is also the progress
+                ' bar maximum (0 when unknown), because ReportProgress sets Value in bytes.
+                Dim iSize As Long = response.ContentLength
 
-            'Display length in KB
-            If sizeLabel IsNot Nothing Then sizeLabel.Text = String.Format("{0} KB", Math.Round(iSize / 1024, 2))
+                'Display length in KB
+                If sizeLabel IsNot Nothing Then sizeLabel.Text = String.Format("{0} KB", Math.Round(iSize / 1024, 2))
 
-            'Create a file stream for the download
-            Dim streamLocal As New FileStream(destinationPath, FileMode.Create)
+                'Create a file stream for the download
+                Using streamLocal As New FileStream(destinationPath, FileMode.Create)
 
-            Dim iBytesRead As Long
-            Dim streamRemote As Stream
+                    Dim iBytesRead As Long
+                    Dim streamRemote As Stream
 
-            'Setup Progress Bar
-            If progressBar IsNot Nothing Then
-                progressBar.Step = 10
-                progressBar.Minimum = 0
-                progressBar.Maximum = CInt(iSize)
-                progressBar.Value = 0
-            End If
+                    'Setup Progress Bar
+                    If progressBar IsNot Nothing Then
+                        progressBar.Step = 10
+                        progressBar.Minimum = 0
+                        progressBar.Maximum = CInt(Math.Max(iSize, 0))
+                        progressBar.Value = 0
+                    End If
 
-            'Download the file and update the progress bar
-            Do
+                    'Download the file and update the progress bar
+                    Do
 
-                'Use a new byte buffer to fill each run of the loop - otherwise on the last loop it contains extra data that is already written to file
-                Dim tempByteBuffer(4095) As Byte
+                        'Use a new byte buffer to fill each run of the loop - otherwise on the last loop it contains extra data that is already written to file
+                        Dim tempByteBuffer(4095) As Byte
 
-                'Make sure this instance has the stream
-                streamRemote = response.GetResponseStream()
+                        'Make sure this instance has the stream
+                        streamRemote = response.GetResponseStream()
 
-                'Read the stream
-                iBytesRead = streamRemote.Read(tempByteBuffer, 0, 4096)
+                        'Read the stream
+                        iBytesRead = streamRemote.Read(tempByteBuffer, 0, 4096)
 
-                'Update the total read
-                iRunningByteTotal = iRunningByteTotal + iBytesRead
+                        'Update the total read
+                        iRunningByteTotal = iRunningByteTotal + iBytesRead
 
-                'Update the current percent complete
-                Dim iPercentDone As Short = CShort(iRunningByteTotal * 100 / iSize)
+                        'Update the current percent complete
+                        Dim iPercentDone As Short = CShort(If(iSize > 0, iRunningByteTotal * 100 / iSize, 0))
 
-                ' A read of zero bytes marks the end of the response, so nothing further is
-                ' written.
-                If iBytesRead = 0 Then Exit Do
+                        ' A read of zero bytes marks the end of the response, so nothing further is
+                        ' written.
+                        If iBytesRead = 0 Then Exit Do
 
-                ' Only the bytes actually read are written, at most 4096 per pass.
-                streamLocal.Write(tempByteBuffer, 0, CInt(iBytesRead))
+                        ' Only the bytes actually read are written, at most 4096 per pass.
+                        streamLocal.Write(tempByteBuffer, 0, CInt(iBytesRead))
 
-                'Update the progress
-                ReportProgress(iSize, iRunningByteTotal, 0R, progressBar, progressLabel)
+                        'Update the progress
+                        ReportProgress(iSize, iRunningByteTotal, 0R, progressBar, progressLabel)
 
-                'Let the form handle the mouse events
-                Call Application.DoEvents()
+                        'Let the form handle the mouse events
+                        Call Application.DoEvents()
 
-            Loop
+                    Loop
 
-            'Close the remote stream
-            response.GetResponseStream.Close()
+                    'Close the remote stream
+                    response.GetResponseStream.Close()
 
-            'Close the file stream
-            streamLocal.Close()
+                    'Close the file stream
+                    streamLocal.Close()
+                End Using
+            End Using
 
             If showSuccessMessage Then
                 MsgBox("Download and extraction succeeded. Please review the files in the destination before committing the changes.", MsgBoxStyle.Critical, "velmemexTool.vb")

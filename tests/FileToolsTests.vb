@@ -35,4 +35,40 @@ Public Class FileToolsTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub DownloadFileSavesABodyOfUnknownOrNoLengthAndFreesTheFileOnAReadError()
+        Dim file As String = Path.GetTempFileName()
+        Dim downloaded As Boolean
+        Try
+            Using bar As New ProgressBar()
+                Assert.Empty(Answering(Sub() FileTools.DownloadFile(Reply("HTTP/1.0 200 OK" & vbCrLf & vbCrLf & "abc"), file, bar, Nothing, Nothing, False, False)))
+                Assert.Equal("abc", IO.File.ReadAllText(file))
+            End Using
+            Assert.Empty(Answering(Sub() FileTools.DownloadFile(Reply("HTTP/1.0 200 OK" & vbCrLf & "Content-Length: 0" & vbCrLf & vbCrLf), file, Nothing, Nothing, Nothing, False, False)))
+            Assert.Equal("", IO.File.ReadAllText(file))
+            Answering(Sub() downloaded = FileTools.DownloadFile(Reply("HTTP/1.1 200 OK" & vbCrLf & "Transfer-Encoding: chunked" & vbCrLf & vbCrLf & "3" & vbCrLf & "abc" & vbCrLf & "zz" & vbCrLf), file, Nothing, Nothing, Nothing, False, False))
+            Assert.False(downloaded)
+            Using New FileStream(file, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+            End Using
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
+    ' Answers one request with the raw reply and returns the address to ask.
+    Private Shared Function Reply(ByVal answer As String) As String
+        Dim listener As New TcpListener(IPAddress.Loopback, 0)
+        listener.Start()
+        Threading.Tasks.Task.Run(Sub()
+                                     Using client As TcpClient = listener.AcceptTcpClient()
+                                         Dim request(4095) As Byte
+                                         client.GetStream().Read(request, 0, request.Length)
+                                         Dim bytes As Byte() = Text.Encoding.ASCII.GetBytes(answer)
+                                         client.GetStream().Write(bytes, 0, bytes.Length)
+                                     End Using
+                                     listener.Stop()
+                                 End Sub)
+        Return "http://127.0.0.1:" & CType(listener.LocalEndpoint, IPEndPoint).Port & "/file"
+    End Function
+
 End Class
