@@ -253,9 +253,8 @@ Friend Module FileTools
                 'Ignoring any files with the hidden file attribute and file extension .gz
                 If ((File.GetAttributes(dirFile.FullName) And FileAttributes.Hidden) <> FileAttributes.Hidden) And (dirFile.Extension <> ".gz") Then
 
-                    ' The .gz file is written next to its source file and replaces any earlier
-                    ' one.
-                    Using zippedStream As Stream = File.Create(dirFile.FullName + ".gz")
+                    ' The .gz file is written to the output folder and replaces any earlier one.
+                    Using zippedStream As Stream = File.Create(outputDirectory + Path.DirectorySeparatorChar + dirFile.Name + ".gz")
                         Using compressionStream As New IO.Compression.GZipStream(zippedStream, IO.Compression.CompressionMode.Compress)
                             originalFileStream.CopyTo(compressionStream)
                         End Using

@@ -47,6 +47,9 @@ Public Class FormJobsTests
         Assert.Equal("alpha", Gunzip(Path.Combine(work, "a.txt.gz")))
         Assert.False(File.Exists(Path.Combine(work, "b.gz.gz")))
         Assert.False(File.Exists(Path.Combine(work, ".hidden.gz")))
+        Dim output As String = Directory.CreateDirectory(Path.Combine(work, "output")).FullName
+        FileTools.CompressDirectory(New DirectoryInfo(work), output)
+        Assert.Equal("alpha", Gunzip(Path.Combine(output, "a.txt.gz")))
     End Sub
 
     <Fact>
