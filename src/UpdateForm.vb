@@ -156,7 +156,7 @@ Public NotInheritable Class UpdateForm
             System.Windows.Forms.Application.DoEvents()
             Me.Refresh()
             lsZipFile = FileTools.CombinePaths(lsDownloadFolder, cGlobals.mmAppUpdateAppSettingsXMLFile & ".zip")
-            lsCopyZipToDir = lsExeFile
+            lsCopyZipToDir = FileTools.CombinePaths(Application.StartupPath, cGlobals.mmAppUpdateAppSettingsXMLFile)
 
             If (FileTools.DownloadFile(My.Settings.UrlApp & "/" & Path.GetFileName(lsZipFile), lsZipFile, ProgressBar, StatusLabel, HintLabel, False, False) = True) Then
                 LogBox.Items.Add("mmDownload: " & lsZipFile)

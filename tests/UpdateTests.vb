@@ -20,6 +20,7 @@ Public Class UpdateTests
         Next
         File.Delete(Path.Combine(beside, "MyAppUpdateFile.exe"))
         File.Delete(Path.Combine(beside, "appName.exe"))
+        File.Delete(Path.Combine(beside, "MyAppUpdateFile.exe.config"))
         Directory.Delete(work, True)
     End Sub
 
@@ -34,6 +35,7 @@ Public Class UpdateTests
         Assert.Equal("new updater", File.ReadAllText(Path.Combine(beside, "appName", "MyAppUpdateFile.exe")))
         Assert.Equal("new app", File.ReadAllText(Path.Combine(beside, "appName.exe")))
         Assert.Equal("new runner", File.ReadAllText(Path.Combine(beside, "AppFolder", "AppRun.exe")))
+        Assert.Equal("<configuration />", File.ReadAllText(Path.Combine(beside, "MyAppUpdateFile.exe.config")))
     End Sub
 
     <Fact>
