@@ -76,6 +76,9 @@ Public NotInheritable Class UpdateForm
                 If (File.Exists(lsExeFileBak) = True) Then
                     My.Computer.FileSystem.DeleteFile(lsExeFileBak)
                     LogBox.Items.Add("fs.DeleteFile(lsExeFileBak): " & lsExeFileBak)
+                ElseIf (Directory.Exists(lsExeFileBak) = True) Then
+                    Directory.Delete(lsExeFileBak, True)
+                    LogBox.Items.Add("Directory.Delete: " & lsExeFileBak)
                 Else
                     LogBox.Items.Add("Info: Could NOT Find lsFileList: " & lsExeFileBak & " Skipping Delete")
                 End If
@@ -123,6 +126,7 @@ Public NotInheritable Class UpdateForm
                 Else
                     LogBox.Items.Add("Error mmCopyZipfile:(else)  " & lsCopyZipToDir)
                     MsgBox("Could NOT Copy: ", MsgBoxStyle.Critical, cGlobals.MyTitle)
+                    Exit Sub
                 End If
             Else
                 MsgBox("Could NOT Extract:" & lsZipFile & vbCrLf & vbCrLf & "Closing Program", vbOKOnly + vbCritical, cGlobals.MyTitle)
@@ -148,6 +152,7 @@ Public NotInheritable Class UpdateForm
                 Else
                     LogBox.Items.Add("Error mmCopyZipfile:(else)  " & lsCopyZipToDir)
                     MsgBox("Could NOT Copy: ", MsgBoxStyle.Critical, cGlobals.MyTitle)
+                    Exit Sub
                 End If
             Else
                 MsgBox("Could NOT Extract:" & lsZipFile & vbCrLf & vbCrLf & "Closing Program", vbOKOnly + vbCritical, cGlobals.MyTitle)
@@ -165,6 +170,7 @@ Public NotInheritable Class UpdateForm
                 Else
                     LogBox.Items.Add("Error mmCopyZipfile:(else)  " & lsCopyZipToDir)
                     MsgBox("Could NOT Copy: ", MsgBoxStyle.Critical, cGlobals.MyTitle)
+                    Exit Sub
                 End If
             Else
                 MsgBox("Could NOT Extract:" & lsZipFile & vbCrLf & vbCrLf & "Closing Program", vbOKOnly + vbCritical, cGlobals.MyTitle)
