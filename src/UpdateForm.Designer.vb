@@ -26,11 +26,11 @@ Partial Class UpdateForm
         Me.ProgressBar = New System.Windows.Forms.ProgressBar()
         Me.StatusLabel = New System.Windows.Forms.Label()
         Me.HintLabel = New System.Windows.Forms.Label()
-        Me.RenameButton = New System.Windows.Forms.Button()
+        Me.CompressFilesButton = New System.Windows.Forms.Button()
         Me.AlertsGroup = New System.Windows.Forms.GroupBox()
         Me.ExtractButton = New System.Windows.Forms.Button()
         Me.CompressButton = New System.Windows.Forms.Button()
-        Me.VerifyButton = New System.Windows.Forms.Button()
+        Me.CompressDirectoryButton = New System.Windows.Forms.Button()
         Me.AlertLabelLow = New System.Windows.Forms.Label()
         Me.TitleLabel = New System.Windows.Forms.Label()
         Me.AlertLabelMid = New System.Windows.Forms.Label()
@@ -85,16 +85,16 @@ Partial Class UpdateForm
         Me.HintLabel.Text = "Label2"
         Me.HintLabel.Visible = False
         '
-        'RenameButton
+        'CompressFilesButton
         '
-        Me.RenameButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.RenameButton.Location = New System.Drawing.Point(427, 407)
-        Me.RenameButton.Name = "Button2"
-        Me.RenameButton.Size = New System.Drawing.Size(134, 32)
-        Me.RenameButton.TabIndex = 4
-        Me.RenameButton.Text = "CopySelectedFile"
-        Me.RenameButton.UseVisualStyleBackColor = True
-        Me.RenameButton.Visible = False
+        Me.CompressFilesButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.CompressFilesButton.Location = New System.Drawing.Point(427, 407)
+        Me.CompressFilesButton.Name = "Button2"
+        Me.CompressFilesButton.Size = New System.Drawing.Size(134, 32)
+        Me.CompressFilesButton.TabIndex = 4
+        Me.CompressFilesButton.Text = "CopySelectedFile"
+        Me.CompressFilesButton.UseVisualStyleBackColor = True
+        Me.CompressFilesButton.Visible = False
         '
         'AlertsGroup
         '
@@ -102,7 +102,7 @@ Partial Class UpdateForm
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.AlertsGroup.Controls.Add(Me.ExtractButton)
         Me.AlertsGroup.Controls.Add(Me.CompressButton)
-        Me.AlertsGroup.Controls.Add(Me.VerifyButton)
+        Me.AlertsGroup.Controls.Add(Me.CompressDirectoryButton)
         Me.AlertsGroup.Controls.Add(Me.AlertLabelLow)
         Me.AlertsGroup.Controls.Add(Me.TitleLabel)
         Me.AlertsGroup.Controls.Add(Me.AlertLabelMid)
@@ -134,15 +134,15 @@ Partial Class UpdateForm
         Me.CompressButton.UseVisualStyleBackColor = True
         Me.CompressButton.Visible = False
         '
-        'VerifyButton
+        'CompressDirectoryButton
         '
-        Me.VerifyButton.Location = New System.Drawing.Point(553, 11)
-        Me.VerifyButton.Name = "GetMyAppUpdate"
-        Me.VerifyButton.Size = New System.Drawing.Size(145, 32)
-        Me.VerifyButton.TabIndex = 8
-        Me.VerifyButton.Text = "Get MyAppUpdate Files:"
-        Me.VerifyButton.UseVisualStyleBackColor = True
-        Me.VerifyButton.Visible = False
+        Me.CompressDirectoryButton.Location = New System.Drawing.Point(553, 11)
+        Me.CompressDirectoryButton.Name = "GetMyAppUpdate"
+        Me.CompressDirectoryButton.Size = New System.Drawing.Size(145, 32)
+        Me.CompressDirectoryButton.TabIndex = 8
+        Me.CompressDirectoryButton.Text = "Get MyAppUpdate Files:"
+        Me.CompressDirectoryButton.UseVisualStyleBackColor = True
+        Me.CompressDirectoryButton.Visible = False
         '
         'AlertLabelLow
         '
@@ -232,7 +232,7 @@ Partial Class UpdateForm
         Me.Controls.Add(Me.DiagnoseButton)
         Me.Controls.Add(Me.CopyButton)
         Me.Controls.Add(Me.AlertsGroup)
-        Me.Controls.Add(Me.RenameButton)
+        Me.Controls.Add(Me.CompressFilesButton)
         Me.Controls.Add(Me.HintLabel)
         Me.Controls.Add(Me.StatusLabel)
         Me.Controls.Add(Me.ProgressBar)
@@ -249,14 +249,14 @@ Partial Class UpdateForm
     Friend WithEvents ProgressBar As System.Windows.Forms.ProgressBar
     Friend WithEvents StatusLabel As Label
     Friend WithEvents HintLabel As Label
-    Friend WithEvents RenameButton As Button
+    Friend WithEvents CompressFilesButton As Button
     Friend WithEvents AlertsGroup As GroupBox
     Friend WithEvents AlertLabelLow As Label
     Friend WithEvents TitleLabel As Label
     Friend WithEvents AlertLabelMid As Label
     Friend WithEvents AlertLabelHigh As Label
     Friend WithEvents CopyButton As Button
-    Friend WithEvents VerifyButton As Button
+    Friend WithEvents CompressDirectoryButton As Button
     Friend WithEvents CompressButton As Button
     Friend WithEvents ExtractButton As Button
     Friend WithEvents DiagnoseButton As Button

@@ -209,11 +209,11 @@ Public NotInheritable Class UpdateForm
     End Sub
 
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub UpdateForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
     End Sub
 
-    Private Sub RenameButton_Click(sender As Object, e As EventArgs) Handles RenameButton.Click
+    Private Sub CompressFilesButton_Click(sender As Object, e As EventArgs) Handles CompressFilesButton.Click
         Try
             Dim lsDir As String
             lsDir = FileTools.BrowseForFolder("Select Folder")
@@ -260,7 +260,7 @@ Public NotInheritable Class UpdateForm
             End Using
         End Using
     End Sub
-    Private Sub VerifyButton_Click(sender As Object, e As EventArgs) Handles VerifyButton.Click
+    Private Sub CompressDirectoryButton_Click(sender As Object, e As EventArgs) Handles CompressDirectoryButton.Click
         Try
             Dim lsDir As String
             lsDir = FileTools.BrowseForFolder("Select Folder")

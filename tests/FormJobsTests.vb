@@ -33,7 +33,7 @@ Public Class FormJobsTests
     <Fact>
     Public Sub CopySelectedFileGzipsEachFileToBak()
         File.WriteAllText(Path.Combine(work, "a.txt"), "alpha")
-        Dim messages As List(Of String) = Answering(Sub() Click(form.RenameButton), work)
+        Dim messages As List(Of String) = Answering(Sub() Click(form.CompressFilesButton), work)
         Assert.Equal("alpha", Gunzip(Path.Combine(work, "a.txt.bak")))
         Assert.Equal({"Copy Completed"}, messages)
     End Sub
@@ -43,7 +43,7 @@ Public Class FormJobsTests
         File.WriteAllText(Path.Combine(work, "a.txt"), "alpha")
         File.WriteAllText(Path.Combine(work, "b.gz"), "beta")
         File.WriteAllText(Path.Combine(work, ".hidden"), "gamma")
-        Answering(Sub() Click(form.VerifyButton), work)
+        Answering(Sub() Click(form.CompressDirectoryButton), work)
         Assert.Equal("alpha", Gunzip(Path.Combine(work, "a.txt.gz")))
         Assert.False(File.Exists(Path.Combine(work, "b.gz.gz")))
         Assert.False(File.Exists(Path.Combine(work, ".hidden.gz")))
