@@ -243,10 +243,8 @@ Friend Module FileTools
 
     Public Sub CompressDirectory(ByVal sourceDirectory As DirectoryInfo, ByVal outputDirectory As String)
 
-        Dim di As DirectoryInfo = sourceDirectory
         ' Only files directly in the folder are compressed; subfolders are not visited.
-        Dim fi As FileInfo() = di.GetFiles() 'Get all the files in the input folder
-        For Each dirFile As FileInfo In fi 'For Each file in the directory
+        For Each dirFile As FileInfo In sourceDirectory.GetFiles() 'For Each file in the directory
 
             Using originalFileStream As FileStream = dirFile.OpenRead()
 

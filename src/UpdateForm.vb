@@ -11,7 +11,6 @@ Public NotInheritable Class UpdateForm
     Private Sub RunButton_Click(sender As Object, e As EventArgs) Handles RunButton.Click
         Try
             RunButton.Enabled = False
-            Dim lsString As String = System.Windows.Forms.Application.StartupPath
             Dim lsCurrentFolder As String = FileTools.CombinePaths(Application.StartupPath, cGlobals.ProgramName)
             Dim lsDownloadFolder As String = FileTools.CombinePaths(Application.StartupPath, cGlobals.DownloadFolder)
             Dim lsZipFile As String
@@ -56,7 +55,7 @@ Public NotInheritable Class UpdateForm
                 LogBox.Items.Add("Directory.CreateDirectory(lsString): " & lsDownloadFolder)
             End If
             System.Windows.Forms.Application.DoEvents()
-            lsExeFileBak = FileTools.CombinePaths(Application.StartupPath, "" & cGlobals.MyAppUpdateFile & ".bak")
+            lsExeFileBak = FileTools.CombinePaths(Application.StartupPath, cGlobals.MyAppUpdateFile & ".bak")
             If (File.Exists(lsExeFileBak) = True) Then
                 My.Computer.FileSystem.DeleteFile(lsExeFileBak)
                 LogBox.Items.Add("fs.DeleteFile(lsExeFileBak): " & lsExeFileBak)
@@ -83,7 +82,7 @@ Public NotInheritable Class UpdateForm
                     LogBox.Items.Add("Info: Could NOT Find lsFileList: " & lsExeFileBak & " Skipping Delete")
                 End If
             Next
-            Dim DirInfo As New DirectoryInfo(lsString)
+            Dim DirInfo As New DirectoryInfo(Application.StartupPath)
             Try
                 For Each fiFile As FileInfo In DirInfo.GetFiles("*.zip")
                     System.Windows.Forms.Application.DoEvents()
@@ -95,7 +94,7 @@ Public NotInheritable Class UpdateForm
                 Next
             Catch
             End Try
-            lsZipFile = FileTools.CombinePaths(lsDownloadFolder, "" & cGlobals.MyAppUpdateFile & ".zip")
+            lsZipFile = FileTools.CombinePaths(lsDownloadFolder, cGlobals.MyAppUpdateFile & ".zip")
             If (FileTools.DownloadFile(My.Settings.UrlApp & "/" & Path.GetFileName(lsZipFile), lsZipFile, ProgressBar, StatusLabel, HintLabel, False, False) = True) Then
                 LogBox.Items.Add("mmDownload: " & lsZipFile)
                 ZipFile.ExtractToDirectory(lsZipFile, lsCurrentFolder)
@@ -109,7 +108,7 @@ Public NotInheritable Class UpdateForm
             lsZipFile = FileTools.CombinePaths(lsDownloadFolder, cGlobals.ProgramName & ".zip")
             If (FileTools.DownloadFile(My.Settings.UrlApp & "/" & Path.GetFileName(lsZipFile), lsZipFile, ProgressBar, StatusLabel, HintLabel, False, False) = True) Then
                 LogBox.Items.Add("mmDownload: " & lsZipFile)
-                ZipFile.ExtractToDirectory(lsZipFile, lsString)
+                ZipFile.ExtractToDirectory(lsZipFile, Application.StartupPath)
             Else
                 MsgBox("Could NOT Extract:" & lsZipFile & vbCrLf & vbCrLf & "Closing Program", vbOKOnly + vbCritical, cGlobals.MyTitle)
                 Exit Sub
@@ -178,9 +177,8 @@ Public NotInheritable Class UpdateForm
             End If
 
             System.Windows.Forms.Application.DoEvents()
-            Dim DirInfo3 As New DirectoryInfo(lsString)
             Try
-                For Each fiFile As FileInfo In DirInfo3.GetFiles("AppRun*.*")
+                For Each fiFile As FileInfo In DirInfo.GetFiles("AppRun*.*")
                     System.Windows.Forms.Application.DoEvents()
                     Me.Refresh()
                     My.Computer.FileSystem.DeleteFile(fiFile.FullName)
@@ -269,7 +267,7 @@ Public NotInheritable Class UpdateForm
                 Exit Sub
             End If
             Dim DirInfo As New DirectoryInfo(lsDir)
-            FileTools.CompressDirectory(New DirectoryInfo(lsDir), lsDir)
+            FileTools.CompressDirectory(DirInfo, lsDir)
             MsgBox("Copy Completed", MsgBoxStyle.Exclamation, cGlobals.MyTitle)
         Catch ex As Exception
             MsgBox(ex.Message.ToString, MsgBoxStyle.Critical, cGlobals.MyTitle)
@@ -307,14 +305,6 @@ Public NotInheritable Class UpdateForm
             LogBox.Items.Add("Sample Text")
             LogBox.Items.Add("Sample Text")
             LogBox.Items.Add("Sample Text")
-
-            Dim desdir As String
-            desdir = "TestZip"
-            Dim lsCurrentFolder As String = FileTools.CombinePaths(Application.StartupPath, cGlobals.ProgramName)
-            Dim lsDownloadFolder As String = FileTools.CombinePaths(Application.StartupPath, cGlobals.DownloadFolder)
-
-            Dim DirInfo3 As New DirectoryInfo(desdir)
-
         Catch ex As Exception
             MsgBox(ex.Message.ToString, MsgBoxStyle.Critical, cGlobals.MyTitle)
         End Try
