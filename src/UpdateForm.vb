@@ -25,7 +25,7 @@ Public NotInheritable Class UpdateForm
                 lsExeFile = FileTools.CombinePaths(Application.StartupPath, cGlobals.AppRunFile)
             End If
             If (File.Exists(lsExeFile) = False) Then
-                MsgBox("File Not Found: " & lsExeFile & vbCrLf & vbCrLf & "Run The MyAppUpdate Program", 16, cGlobals.MyTitle)
+                MsgBox("File Not Found: " & lsExeFile & vbCrLf & vbCrLf & "Run The MyAppUpdate Program", MsgBoxStyle.Critical, cGlobals.MyTitle)
                 Me.Close()
                 Exit Sub
             End If
@@ -34,7 +34,7 @@ Public NotInheritable Class UpdateForm
             LogBox.Items.Add("LoadExeVersion: " & lsExeFile)
             Dim lsMsg As String = FileVersionInfo.GetVersionInfo(lsExeFile).ProductName & " " & FileTools.GetFileVersion(lsExeFile)
             If lsMsg.StartsWith("MyAppUpdate") = False Then
-                MsgBox("MyAppUpdate Executable: " & lsExeFile & vbCrLf & "MyAppUpdateFile.exe is: " & lsMsg, 16, cGlobals.MyTitle)
+                MsgBox("MyAppUpdate Executable: " & lsExeFile & vbCrLf & "MyAppUpdateFile.exe is: " & lsMsg, MsgBoxStyle.Critical, cGlobals.MyTitle)
                 Me.Close()
                 Exit Sub
             End If
