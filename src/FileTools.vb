@@ -23,7 +23,7 @@ Friend Module FileTools
 
     End Function
 
-    Public Function mmCopyZipCompressedFileFromFromZipToDirectory(ByVal zipFile As String, ByVal destinationPath As String) As Boolean
+    Public Function mmCopyZipCompressedFileFromZipToFile(ByVal zipFile As String, ByVal destinationPath As String) As Boolean
 
         Try
             ' The file that the zip holds (its first entry) is written to exactly the destination

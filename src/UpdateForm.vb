@@ -120,7 +120,7 @@ Public NotInheritable Class UpdateForm
             If (FileTools.DownloadFile(My.Settings.UrlApp & "/" & Path.GetFileName(lsZipFile), lsZipFile, ProgressBar, StatusLabel, HintLabel, False, False) = True) Then
 
                 LogBox.Items.Add("mmDownload: " & lsZipFile)
-                If (FileTools.mmCopyZipCompressedFileFromFromZipToDirectory(lsZipFile, lsCopyZipToDir)) = True Then
+                If (FileTools.mmCopyZipCompressedFileFromZipToFile(lsZipFile, lsCopyZipToDir)) = True Then
                     LogBox.Items.Add("ZipFile.ExtractDirectory: " & lsCopyZipToDir)
                 Else
                     LogBox.Items.Add("Error mmCopyZipfile:(else)  " & lsCopyZipToDir)
@@ -146,7 +146,7 @@ Public NotInheritable Class UpdateForm
             If (FileTools.DownloadFile(My.Settings.UrlApp & "/" & Path.GetFileName(lsZipFile), lsZipFile, ProgressBar, StatusLabel, HintLabel, False, False) = True) Then
 
                 LogBox.Items.Add("mmDownload: " & lsZipFile)
-                If (FileTools.mmCopyZipCompressedFileFromFromZipToDirectory(lsZipFile, lsCopyZipToDir)) = True Then
+                If (FileTools.mmCopyZipCompressedFileFromZipToFile(lsZipFile, lsCopyZipToDir)) = True Then
                     LogBox.Items.Add("ZipFile.ExtractDirectory: " & lsCopyZipToDir)
                 Else
                     LogBox.Items.Add("Error mmCopyZipfile:(else)  " & lsCopyZipToDir)
@@ -164,7 +164,7 @@ Public NotInheritable Class UpdateForm
 
             If (FileTools.DownloadFile(My.Settings.UrlApp & "/" & Path.GetFileName(lsZipFile), lsZipFile, ProgressBar, StatusLabel, HintLabel, False, False) = True) Then
                 LogBox.Items.Add("mmDownload: " & lsZipFile)
-                If (FileTools.mmCopyZipCompressedFileFromFromZipToDirectory(lsZipFile, lsCopyZipToDir)) = True Then
+                If (FileTools.mmCopyZipCompressedFileFromZipToFile(lsZipFile, lsCopyZipToDir)) = True Then
                     LogBox.Items.Add("ZipFile.ExtractDirectory: " & lsCopyZipToDir)
                 Else
                     LogBox.Items.Add("Error mmCopyZipfile:(else)  " & lsCopyZipToDir)
@@ -234,7 +234,7 @@ Public NotInheritable Class UpdateForm
         Try
             Dim lsFile As String = FileTools.CombinePaths(Application.StartupPath, "AppRun.exe")
             Dim lsDest As String = FileTools.CombinePaths(Application.StartupPath, "AppRunZipParameterTest.exe")
-            FileTools.mmCopyZipCompressedFileFromFromZipToDirectory(lsFile, lsDest)
+            FileTools.mmCopyZipCompressedFileFromZipToFile(lsFile, lsDest)
         Catch ex As Exception
             MsgBox(ex.Message.ToString, MsgBoxStyle.Critical, cGlobals.MyTitle)
         End Try

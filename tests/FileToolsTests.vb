@@ -26,7 +26,7 @@ Public Class FileToolsTests
         Dim copied As Boolean = True
         Try
             IO.File.WriteAllText(file, "no zip")
-            Dim messages As List(Of String) = Answering(Sub() copied = FileTools.mmCopyZipCompressedFileFromFromZipToDirectory(file, file & ".copy"))
+            Dim messages As List(Of String) = Answering(Sub() copied = FileTools.mmCopyZipCompressedFileFromZipToFile(file, file & ".copy"))
             Assert.False(copied)
             Assert.Single(messages)
             Assert.False(IO.File.Exists(file & ".copy"))
